@@ -1,0 +1,84 @@
+Imports System.Reflection
+
+''' <summary>
+''' Run as a child process of a test: "susTests.exe PROGRAM.exe STEP...". It starts the program's
+''' own entry point on this thread and plays the steps against its windows on another, printing
+''' what it sees. The program's End then ends this process, as it would end the program.
+''' Steps: form:NAME (wait for it), show:CONTROL, set:CONTROL=TEXT, click:CONTROL (a button or
+''' menu item), msg (answer the next message box, printing its text), exit.
+''' </summary>
+Module Driver
+    Const Wait As Integer = 20000
+
+    <STAThread()>
+    Sub Main(ByVal args() As String)
+        Dim program As Assembly = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args(0)))
+        Dim steps As New Threading.Thread(Sub() Play(args.Skip(1).ToArray()))
+        steps.IsBackground = True
+        steps.Start()
+        Dim entry As MethodInfo = program.EntryPoint
+        entry.Invoke(Nothing, If(entry.GetParameters().Length = 0, Nothing, New Object() {New String() {}}))
+    End Sub
+
+    Private Sub Play(ByVal steps() As String)
+        Dim frm As Form = Nothing
+        For Each stp As String In steps
+            Dim verb As String = stp.Split(":"c)(0)
+            Dim arg As String = stp.Substring(verb.Length + If(stp.Contains(":"), 1, 0))
+            Select Case verb
+                Case "form"
+                    frm = Until(Function() OpenForm(Function(f) f.Name = arg AndAlso f.Visible), stp)
+                Case "show"
+                    Console.WriteLine(arg & "=" & CStr(frm.Invoke(New Func(Of Object)(Function() Member(frm, arg).Text))))
+                Case "set"
+                    Dim parts() As String = arg.Split("="c)
+                    frm.Invoke(New MethodInvoker(Sub() Member(frm, parts(0)).Text = parts(1)))
+                Case "click"
+                    frm.BeginInvoke(New MethodInvoker(Sub() Member(frm, arg).PerformClick()))
+                Case "msg"
+                    Console.WriteLine("msg=" & Answer(Until(Function() OpenForm(AddressOf IsMessageBox), stp)))
+                Case "exit"
+                    Environment.Exit(0)
+            End Select
+        Next
+    End Sub
+
+    ''' <summary>Polls until pick gives a form; a step that waits in vain ends the run with 2.</summary>
+    Function Until(ByVal pick As Func(Of Form), ByVal stp As String) As Form
+        Dim limit As Date = Now.AddMilliseconds(Wait)
+        Do
+            Dim f As Form = pick()
+            If f IsNot Nothing Then Return f
+            Threading.Thread.Sleep(50)
+        Loop While Now < limit
+        Console.WriteLine("timeout:" & stp)
+        Environment.Exit(2)
+        Return Nothing
+    End Function
+
+    Function OpenForm(ByVal test As Func(Of Form, Boolean)) As Form
+        Try
+            For Each f As Form In Application.OpenForms
+                If f.IsHandleCreated AndAlso test(f) Then Return f
+            Next
+        Catch ex As InvalidOperationException
+        End Try
+        Return Nothing
+    End Function
+
+    Function IsMessageBox(ByVal f As Form) As Boolean
+        Return f.GetType().Name = "MessageBoxForm"
+    End Function
+
+    ''' <summary>Closes a message box as its OK button would and gives back its text.</summary>
+    Function Answer(ByVal box As Form) As String
+        Dim text As String = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+        box.BeginInvoke(New MethodInvoker(AddressOf box.Close))
+        Return text
+    End Function
+
+    ''' <summary>A designer field of the form (its WithEvents property), by name.</summary>
+    Function Member(ByVal frm As Form, ByVal name As String) As Object
+        Return frm.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(frm)
+    End Function
+End Module

@@ -1,0 +1,68 @@
+Imports System.Diagnostics
+
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>What the tests share: message boxes, the .sreg files, and child processes.</summary>
+Module Helpers
+    ''' <summary>Where the programs keep their .sreg files and database on this host.</summary>
+    Public ReadOnly Common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+    Public ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>Runs action on this thread while another answers each message box that opens.</summary>
+    Function Messages(ByVal action As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim seen As New HashSet(Of Form)
+        Dim done As Boolean = False
+        Dim answerer As New Threading.Thread(
+            Sub()
+                Do Until done
+                    Dim box As Form = Driver.OpenForm(Function(f) Driver.IsMessageBox(f) AndAlso Not seen.Contains(f))
+                    If box IsNot Nothing Then
+                        seen.Add(box)
+                        SyncLock texts
+                            texts.Add(Driver.Answer(box))
+                        End SyncLock
+                    End If
+                    Threading.Thread.Sleep(30)
+                Loop
+            End Sub)
+        answerer.Start()
+        Try
+            action()
+            Application.DoEvents()
+        Finally
+            done = True
+            answerer.Join()
+        End Try
+        Return texts
+    End Function
+
+    ''' <summary>Writes KEY.sreg with these "name=value" lines, as the programs' REG section.</summary>
+    Sub WriteSreg(ByVal key As String, ByVal ParamArray lines() As String)
+        Dim path As String = IO.Path.Combine(Common, key.Replace("\", "/") & ".sreg")
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
+        IO.File.WriteAllText(path, "[REG]" & vbCrLf & String.Join("", lines.Select(Function(l) l & vbCrLf)))
+    End Sub
+
+    Function ReadSreg(ByVal key As String) As String
+        Dim path As String = IO.Path.Combine(Common, key.Replace("\", "/") & ".sreg")
+        Return If(IO.File.Exists(path), IO.File.ReadAllText(path), "")
+    End Function
+
+    ''' <summary>Starts a program of the test folder under Mono, as the README starts it.</summary>
+    Function Start(ByVal exe As String, ByVal ParamArray args() As String) As Process
+        Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(Bin, exe) & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.WorkingDirectory = Bin
+        Return Process.Start(info)
+    End Function
+
+    ''' <summary>Plays Driver steps against a program's own start, to its end; gives back what it printed.</summary>
+    Function Drive(ByVal exe As String, ByVal ParamArray steps() As String) As String
+        Dim p As Process = Start("susTests.exe", {exe}.Concat(steps).ToArray())
+        Dim output As String = p.StandardOutput.ReadToEnd()
+        If Not p.WaitForExit(60000) Then p.Kill()
+        Return output.Replace(vbCr, "").TrimEnd(ChrW(10))
+    End Function
+End Module
