@@ -49,6 +49,46 @@ Module Helpers
         Return If(IO.File.Exists(path), IO.File.ReadAllText(path), "")
     End Function
 
+    Public ReadOnly Database As String = IO.Path.Combine(Common, "SuspiciousUSBShutout/susDatabase.sus")
+
+    ''' <summary>Makes the server's database anew from the schema, then runs these statements on it.</summary>
+    Sub FreshDatabase(ByVal ParamArray statements() As String)
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Database))
+        IO.File.Delete(Database)
+        Query(IO.File.ReadAllText(IO.Path.Combine(Bin, "susDatabase.sql")) & String.Join(";", statements))
+    End Sub
+
+    ''' <summary>Runs SQL on the database; gives back the rows it reads, "a|b" each, joined by ";".</summary>
+    Function Query(ByVal sql As String) As String
+        Dim rows As New List(Of String)
+        Using db As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Database), cmd As Mono.Data.Sqlite.SqliteCommand = db.CreateCommand()
+            db.Open()
+            cmd.CommandText = sql
+            Using r As Mono.Data.Sqlite.SqliteDataReader = cmd.ExecuteReader()
+                While r.Read()
+                    rows.Add(String.Join("|", Enumerable.Range(0, r.FieldCount).Select(Function(i) Text(r.GetValue(i)))))
+                End While
+            End Using
+        End Using
+        Return String.Join(";", rows)
+    End Function
+
+    Private Function Text(ByVal value As Object) As String
+        If TypeOf value Is DBNull Then Return "NULL"
+        If TypeOf value Is Date Then Return CDate(value).ToString("yyyy-MM-dd HH:mm:ss")
+        Return CStr(value)
+    End Function
+
+    ''' <summary>Waits up to 30 s for a condition; true when it came.</summary>
+    Function Eventually(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim limit As Date = Now.AddSeconds(30)
+        Do Until condition()
+            If Now > limit Then Return False
+            Threading.Thread.Sleep(100)
+        Loop
+        Return True
+    End Function
+
     ''' <summary>Starts a program of the test folder under Mono, as the README starts it.</summary>
     Function Start(ByVal exe As String, ByVal ParamArray args() As String) As Process
         Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(Bin, exe) & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))
