@@ -5,7 +5,8 @@ Imports System.Reflection
 ''' own entry point on this thread and plays the steps against its windows on another, printing
 ''' what it sees. The program's End then ends this process, as it would end the program.
 ''' Steps: form:NAME (wait for it), show:CONTROL, set:CONTROL=TEXT, click:CONTROL (a button or
-''' menu item), msg (answer the next message box, printing its text), exit.
+''' menu item), list:LISTVIEW (print its rows), select:LISTVIEW=ROW, msg (answer the next message
+''' box, printing its text), exit. A test plays steps in its own process too (Helpers.Played).
 ''' </summary>
 Module Driver
     Const Wait As Integer = 20000
@@ -13,46 +14,67 @@ Module Driver
     <STAThread()>
     Sub Main(ByVal args() As String)
         Dim program As Assembly = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args(0)))
-        Dim steps As New Threading.Thread(Sub() Play(args.Skip(1).ToArray()))
+        Dim steps As New Threading.Thread(Sub() If Not Play(args.Skip(1).ToArray(), Console.Out) Then Environment.Exit(2))
         steps.IsBackground = True
         steps.Start()
         Dim entry As MethodInfo = program.EntryPoint
         entry.Invoke(Nothing, If(entry.GetParameters().Length = 0, Nothing, New Object() {New String() {}}))
     End Sub
 
-    Private Sub Play(ByVal steps() As String)
+    ''' <summary>Plays the steps, printing to output; false when a step waited in vain.</summary>
+    Function Play(ByVal steps() As String, ByVal output As IO.TextWriter) As Boolean
         Dim frm As Form = Nothing
+        Dim box As Form = Nothing
+        Dim answered As New HashSet(Of Form)
         For Each stp As String In steps
             Dim verb As String = stp.Split(":"c)(0)
             Dim arg As String = stp.Substring(verb.Length + If(stp.Contains(":"), 1, 0))
             Select Case verb
                 Case "form"
-                    frm = Until(Function() OpenForm(Function(f) f.Name = arg AndAlso f.Visible), stp)
+                    frm = Until(Function() OpenForm(Function(f) f.Name = arg AndAlso Shown(f)))
+                    If frm Is Nothing Then Exit Select
                 Case "show"
-                    Console.WriteLine(arg & "=" & CStr(frm.Invoke(New Func(Of Object)(Function() Member(frm, arg).Text))))
+                    output.WriteLine(arg & "=" & CStr(frm.Invoke(New Func(Of Object)(Function() Member(frm, arg).Text))))
+                Case "list"
+                    frm.Invoke(New MethodInvoker(
+                        Sub()
+                            For Each row As ListViewItem In Member(frm, arg).Items
+                                output.WriteLine(String.Join("|", row.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(c) c.Text)))
+                            Next
+                        End Sub))
+                Case "select"
+                    Dim parts() As String = arg.Split("="c)
+                    frm.Invoke(New MethodInvoker(Sub() Member(frm, parts(0)).Items(CInt(parts(1))).Selected = True))
                 Case "set"
                     Dim parts() As String = arg.Split("="c)
                     frm.Invoke(New MethodInvoker(Sub() Member(frm, parts(0)).Text = parts(1)))
                 Case "click"
                     frm.BeginInvoke(New MethodInvoker(Sub() Member(frm, arg).PerformClick()))
                 Case "msg"
-                    Console.WriteLine("msg=" & Answer(Until(Function() OpenForm(AddressOf IsMessageBox), stp)))
+                    box = Until(Function() OpenForm(Function(f) IsMessageBox(f) AndAlso Not answered.Contains(f)))
+                    If box IsNot Nothing Then
+                        answered.Add(box)
+                        output.WriteLine("msg=" & Answer(box))
+                    End If
                 Case "exit"
                     Environment.Exit(0)
             End Select
+            If (verb = "form" AndAlso frm Is Nothing) OrElse (verb = "msg" AndAlso box Is Nothing) Then
+                output.WriteLine("timeout:" & stp)
+                Return False
+            End If
         Next
-    End Sub
+        Return True
+    End Function
 
-    ''' <summary>Polls until pick gives a form; a step that waits in vain ends the run with 2.</summary>
-    Function Until(ByVal pick As Func(Of Form), ByVal stp As String) As Form
+    ''' <summary>Polls until pick gives a form, or Nothing after the wait.</summary>
+    Function Until(ByVal pick As Func(Of Form)) As Form
         Dim limit As Date = Now.AddMilliseconds(Wait)
         Do
             Dim f As Form = pick()
             If f IsNot Nothing Then Return f
             Threading.Thread.Sleep(50)
         Loop While Now < limit
-        Console.WriteLine("timeout:" & stp)
-        Environment.Exit(2)
         Return Nothing
     End Function
 
@@ -64,6 +86,11 @@ Module Driver
         Catch ex As InvalidOperationException
         End Try
         Return Nothing
+    End Function
+
+    ''' <summary>Whether the form has loaded and shown (Mono's own flag; Visible comes before Load).</summary>
+    Function Shown(ByVal f As Form) As Boolean
+        Return CBool(GetType(Form).GetField("is_loaded", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
     End Function
 
     Function IsMessageBox(ByVal f As Form) As Boolean

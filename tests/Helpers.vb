@@ -37,6 +37,16 @@ Module Helpers
         Return texts
     End Function
 
+    ''' <summary>Runs action on this thread while Driver steps are played against its windows.</summary>
+    Function Played(ByVal steps() As String, ByVal action As Action) As String
+        Dim output As New IO.StringWriter
+        Dim player As New Threading.Thread(Sub() Driver.Play(steps, output))
+        player.Start()
+        action()
+        player.Join()
+        Return output.ToString().Replace(vbCr, "").TrimEnd(ChrW(10))
+    End Function
+
     ''' <summary>Writes KEY.sreg with these "name=value" lines, as the programs' REG section.</summary>
     Sub WriteSreg(ByVal key As String, ByVal ParamArray lines() As String)
         Dim path As String = IO.Path.Combine(Common, key.Replace("\", "/") & ".sreg")
@@ -101,8 +111,9 @@ Module Helpers
     ''' <summary>Plays Driver steps against a program's own start, to its end; gives back what it printed.</summary>
     Function Drive(ByVal exe As String, ByVal ParamArray steps() As String) As String
         Dim p As Process = Start("susTests.exe", {exe}.Concat(steps).ToArray())
-        Dim output As String = p.StandardOutput.ReadToEnd()
-        If Not p.WaitForExit(60000) Then p.Kill()
-        Return output.Replace(vbCr, "").TrimEnd(ChrW(10))
+        Dim output As Threading.Tasks.Task(Of String) = p.StandardOutput.ReadToEndAsync()
+        Dim ended As Boolean = p.WaitForExit(60000)
+        If Not ended Then p.Kill()
+        Return (output.Result & If(ended, "", "killed")).Replace(vbCr, "").TrimEnd(ChrW(10))
     End Function
 End Module

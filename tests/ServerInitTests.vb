@@ -10,7 +10,7 @@ Public Class ServerInitTests
         IO.File.Delete(IO.Path.Combine(Common, "Software/SuspiciousUSBShutout/Server.sreg"))
         ' Under Mono, making the .sreg file and granting the folder and database rights each show
         ' AccessRightChange's PlatformNotSupportedException message.
-        Assert.EndsWith("txtPort=49600", Drive("susServerInit.exe", "msg", "msg", "msg", "msg", "form:frmInit", "show:txtPort", "exit"))
+        Assert.EndsWith("txtPort=49600", Drive("susServerInit.exe", "msg", "msg", "msg", "form:frmInit", "show:txtPort", "exit"))
         Assert.Equal("49600", Server.RegAccess7.GetReg(Key, "PortNo"))
 
         WriteSreg(Key, "PortNo=50004", "EndRequest=1")
