@@ -6,18 +6,19 @@ Imports System.Reflection
 ''' what it sees. The program's End then ends this process, as it would end the program.
 ''' Steps: form:NAME (wait for it), show:CONTROL, set:CONTROL=TEXT, click:CONTROL (a button or
 ''' menu item), list:LISTVIEW (print its rows), select:LISTVIEW=ROW, msg (answer the next message
-''' box, printing its text), exit. A test plays steps in its own process too (Helpers.Played).
+''' box, printing its text), value:MODULE.FIELD (print a field of the program), sleep:MS, exit. A test plays steps in its own process too (Helpers.Played).
 ''' </summary>
 Module Driver
     Const Wait As Integer = 20000
+    Private Program As Assembly
 
     <STAThread()>
     Sub Main(ByVal args() As String)
-        Dim program As Assembly = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args(0)))
+        Program = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args(0)))
         Dim steps As New Threading.Thread(Sub() If Not Play(args.Skip(1).ToArray(), Console.Out) Then Environment.Exit(2))
         steps.IsBackground = True
         steps.Start()
-        Dim entry As MethodInfo = program.EntryPoint
+        Dim entry As MethodInfo = Program.EntryPoint
         entry.Invoke(Nothing, If(entry.GetParameters().Length = 0, Nothing, New Object() {New String() {}}))
     End Sub
 
@@ -56,6 +57,11 @@ Module Driver
                         answered.Add(box)
                         output.WriteLine("msg=" & Answer(box))
                     End If
+                Case "value"
+                    Dim dot As Integer = arg.LastIndexOf("."c)
+                    output.WriteLine(arg & "=" & CStr(Program.GetType(arg.Substring(0, dot)).GetField(arg.Substring(dot + 1)).GetValue(Nothing)))
+                Case "sleep"
+                    Threading.Thread.Sleep(CInt(arg))
                 Case "exit"
                     Environment.Exit(0)
             End Select

@@ -89,9 +89,9 @@ Module Helpers
         Return CStr(value)
     End Function
 
-    ''' <summary>Waits up to 30 s for a condition; true when it came.</summary>
-    Function Eventually(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim limit As Date = Now.AddSeconds(30)
+    ''' <summary>Waits for a condition, 30 s unless told; true when it came.</summary>
+    Function Eventually(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30) As Boolean
+        Dim limit As Date = Now.AddSeconds(seconds)
         Do Until condition()
             If Now > limit Then Return False
             Threading.Thread.Sleep(100)
@@ -108,12 +108,61 @@ Module Helpers
         Return Process.Start(info)
     End Function
 
+    ''' <summary>Whether susSub1 runs, as susWatcher itself checks it.</summary>
+    Function Sub1Running(Optional ByRef id As Integer = 0) As Boolean
+        Return susWatcher.susWatcher.ProcessAliveCheck("susSub1.exe", "susSub1.exe".Length, id)
+    End Function
+
+    Sub StopSub1()
+        Dim id As Integer
+        Do While Sub1Running(id)
+            Process.GetProcessById(id).Kill()
+            Threading.Thread.Sleep(300)
+        Loop
+    End Sub
+
     ''' <summary>Plays Driver steps against a program's own start, to its end; gives back what it printed.</summary>
     Function Drive(ByVal exe As String, ByVal ParamArray steps() As String) As String
         Dim p As Process = Start("susTests.exe", {exe}.Concat(steps).ToArray())
-        Dim output As Threading.Tasks.Task(Of String) = p.StandardOutput.ReadToEndAsync()
-        Dim ended As Boolean = p.WaitForExit(60000)
-        If Not ended Then p.Kill()
-        Return (output.Result & If(ended, "", "killed")).Replace(vbCr, "").TrimEnd(ChrW(10))
+        Dim output As New List(Of String)
+        AddHandler p.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then SyncLock output : output.Add(e.Data) : End SyncLock
+        p.BeginOutputReadLine()
+        ' Not the end of its output: a program that it started (susSub1) holds the same pipe.
+        If Not p.WaitForExit(60000) Then
+            p.Kill()
+            output.Add("killed")
+        End If
+        Threading.Thread.Sleep(200)
+        SyncLock output
+            Return String.Join(vbLf, output)
+        End SyncLock
     End Function
 End Module
+
+''' <summary>The server stand-in, on the port that Server.sreg names; Lines holds what it printed.</summary>
+Class ServerStandIn
+    Implements IDisposable
+    Public Const Port As Integer = 50100
+    Public ReadOnly Lines As New List(Of String)
+    Private ReadOnly Server As Process
+
+    Sub New()
+        WriteSreg("Software\SuspiciousUSBShutout\Server", "PortNo=" & Port)
+        Server = Start("susServer.exe")
+        AddHandler Server.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then SyncLock Lines : Lines.Add(e.Data) : End SyncLock
+        Server.BeginOutputReadLine()
+        Eventually(Function() Records("") > 0)
+    End Sub
+
+    ''' <summary>The records it got whose JobId is jobId ("" once it listens: its first line).</summary>
+    Function Records(ByVal jobId As String) As Integer
+        SyncLock Lines
+            Return If(jobId = "", Lines.Count, Lines.Where(Function(l) l.StartsWith("record " & jobId & " ")).Count())
+        End SyncLock
+    End Function
+
+    Sub Dispose() Implements IDisposable.Dispose
+        Server.Kill()
+        Server.WaitForExit()
+    End Sub
+End Class

@@ -67,12 +67,24 @@ Public Class frmsusClientEndReq
         For Each Proclist In Procs
             ' ProcessName has no extension, so the last four characters are cut off: a length of
             ' 14 for "susWatcher.exe" keeps "susWatcher". An ExeLength below 4 makes Mid throw.
-            If Proclist.ProcessName = Mid(myName, 1, ExeLength - 4) Then
+            If Proclist.ProcessName = Mid(myName, 1, ExeLength - 4) OrElse MonoExe(Proclist) = myName Then
                 ProcessID = Proclist.Id
                 ProcessAliveCheck = True
                 Exit For
             End If
         Next
 
+    End Function
+
+    ''' <summary>
+    ''' Under Mono every program's ProcessName is the runtime's ("mono-sgen"), and the program's exe
+    ''' is the runtime's first argument. Empty for any other process.
+    ''' </summary>
+    Function MonoExe(ByVal p As System.Diagnostics.Process) As String
+        Try
+            If p.ProcessName.StartsWith("mono") Then Return IO.Path.GetFileName(IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(Chr(0))(1))
+        Catch ex As Exception
+        End Try
+        Return ""
     End Function
 End Class

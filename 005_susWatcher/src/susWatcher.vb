@@ -202,7 +202,7 @@ Module susWatcher
 
         End If
 
-        Sub1Path = ApPath & "\susSub1.exe"
+        Sub1Path = IO.Path.Combine(ApPath, "susSub1.exe")
         ' True asks ProcessFork to make sure susSub1.exe is running before the window opens.
         ProcessFork(True, Sub1Path, "susSub1.exe")
         MsgCnt = 0
@@ -680,7 +680,7 @@ Module susWatcher
         ps = Process.GetProcesses
         ProcessAliveCheck = False
         For Each p In ps
-            If p.ProcessName = Mid$(myName, 1, ExeLength - 4) Then
+            If p.ProcessName = Mid$(myName, 1, ExeLength - 4) OrElse MonoExe(p) = myName Then
                 ProcessID = p.Id
                 ProcessAliveCheck = True
                 Exit For
@@ -690,6 +690,18 @@ Module susWatcher
 
     End Function
 
+
+    ''' <summary>
+    ''' Under Mono every program's ProcessName is the runtime's ("mono-sgen"), and the program's exe
+    ''' is the runtime's first argument. Empty for any other process.
+    ''' </summary>
+    Function MonoExe(ByVal p As Process) As String
+        Try
+            If p.ProcessName.StartsWith("mono") Then Return IO.Path.GetFileName(IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(Chr(0))(1))
+        Catch ex As Exception
+        End Try
+        Return ""
+    End Function
 
     ''' <summary>
     ''' Same as SendServer but adds no new record. It only flushes whatever is already queued in the
