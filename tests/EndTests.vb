@@ -8,6 +8,7 @@ Public Class EndTests
     Private Shared Function Agent() As Process
         FreshDatabase()
         WriteSreg(Key, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port, "ReqIntvl=60")
+        IO.Directory.CreateDirectory(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client"))
         IO.File.WriteAllText(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client/ListInfoFile_" & Environment.UserName), "")
         StopSub1()
         Dim p As Process = Start("susWatcher.exe")
