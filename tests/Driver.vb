@@ -1,9 +1,9 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Run as a child process of a test: "susTests.exe PROGRAM.exe STEP...". It starts the program's
-''' own entry point on this thread and plays the steps against its windows on another, printing
-''' what it sees. The program's End then ends this process, as it would end the program.
+''' Run as a child process of a test: "susTests.exe OUTPUT PROGRAM.exe STEP...". It starts the
+''' program's own entry point on this thread and plays the steps against its windows on another,
+''' writing what it sees to the file OUTPUT. The program's End then ends this process, as it would end the program.
 ''' Steps: form:NAME (wait for it), show:CONTROL, set:CONTROL=TEXT, click:CONTROL (a button or
 ''' menu item), list:LISTVIEW (print its rows), select:LISTVIEW=ROW, msg (answer the next message
 ''' box, printing its text), value:MODULE.FIELD (print a field of the program), sleep:MS, exit. A test plays steps in its own process too (Helpers.Played).
@@ -14,8 +14,9 @@ Module Driver
 
     <STAThread()>
     Sub Main(ByVal args() As String)
-        Program = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args(0)))
-        Dim steps As New Threading.Thread(Sub() If Not Play(args.Skip(1).ToArray(), Console.Out) Then Environment.Exit(2))
+        Dim output As New IO.StreamWriter(args(0)) With {.AutoFlush = True}
+        Program = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args(1)))
+        Dim steps As New Threading.Thread(Sub() If Not Play(args.Skip(2).ToArray(), output) Then Environment.Exit(2))
         steps.IsBackground = True
         steps.Start()
         Dim entry As MethodInfo = Program.EntryPoint

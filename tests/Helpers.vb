@@ -123,19 +123,12 @@ Module Helpers
 
     ''' <summary>Plays Driver steps against a program's own start, to its end; gives back what it printed.</summary>
     Function Drive(ByVal exe As String, ByVal ParamArray steps() As String) As String
-        Dim p As Process = Start("susTests.exe", {exe}.Concat(steps).ToArray())
-        Dim output As New List(Of String)
-        AddHandler p.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then SyncLock output : output.Add(e.Data) : End SyncLock
-        p.BeginOutputReadLine()
-        ' Not the end of its output: a program that it started (susSub1) holds the same pipe.
-        If Not p.WaitForExit(60000) Then
-            p.Kill()
-            output.Add("killed")
-        End If
-        Threading.Thread.Sleep(200)
-        SyncLock output
-            Return String.Join(vbLf, output)
-        End SyncLock
+        ' A file, not a pipe: a program that it starts (susSub1) would hold the pipe open.
+        Dim output As String = IO.Path.GetTempFileName()
+        Dim p As Process = Start("susTests.exe", {output, exe}.Concat(steps).ToArray())
+        Dim ended As Boolean = p.WaitForExit(60000)
+        If Not ended Then p.Kill()
+        Return (IO.File.ReadAllText(output) & If(ended, "", "killed")).Replace(vbCr, "").TrimEnd(ChrW(10))
     End Function
 End Module
 

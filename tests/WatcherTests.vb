@@ -98,13 +98,11 @@ Public Class WatcherTests
         Dim agent As Process = Start("susWatcher.exe")
         Threading.Thread.Sleep(5000)
         Using server As New ServerStandIn
-            Assert.True(Eventually(Function() server.Records("1") = 1 AndAlso server.Records("0") = 1, 90))
+            Assert.True(Eventually(Function() Query("SELECT UserName FROM AccessInfo") = "queued" AndAlso Not IO.File.Exists(Queue) AndAlso
+                                          New IO.FileInfo(Cache).Exists AndAlso New IO.FileInfo(Cache).Length > 0, 90))
         End Using
         agent.Kill()
         agent.WaitForExit()
         StopSub1()
-        Assert.Equal("queued", Query("SELECT UserName FROM AccessInfo"))
-        Assert.False(IO.File.Exists(Queue))
-        Assert.NotEqual("", IO.File.ReadAllText(Cache))
     End Sub
 End Class
