@@ -75,16 +75,4 @@ Public Class frmsusClientEndReq
         Next
 
     End Function
-
-    ''' <summary>
-    ''' Under Mono every program's ProcessName is the runtime's ("mono-sgen"), and the program's exe
-    ''' is the runtime's first argument. Empty for any other process.
-    ''' </summary>
-    Function MonoExe(ByVal p As System.Diagnostics.Process) As String
-        Try
-            If p.ProcessName.StartsWith("mono") Then Return IO.Path.GetFileName(IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(Chr(0))(1))
-        Catch ex As Exception
-        End Try
-        Return ""
-    End Function
 End Class
