@@ -29,6 +29,19 @@ Public Class ClientInitTests
         Assert.True(IO.File.Exists(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client/susClientInit.ini")))
     End Sub
 
+    <Fact>
+    Sub ASecondCopyEndsAtOnceWhileTheFirstRuns()
+        Dim first As Process = Start("susClientInit.exe")
+        Threading.Thread.Sleep(3000)
+        Try
+            Assert.True(Start("susClientInit.exe").WaitForExit(10000))
+            Assert.False(first.HasExited)
+        Finally
+            first.Kill()
+            first.WaitForExit()
+        End Try
+    End Sub
+
     Private Shared Function Opened() As Client.frmInit
         Client.DataArea.IP = "srv01"
         Client.DataArea.Port = "50001"

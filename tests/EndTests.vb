@@ -22,7 +22,7 @@ Public Class EndTests
             Dim p As Process = Agent()
             Threading.Thread.Sleep(10000)
             Assert.Equal(0, server.Records("1"))
-            Assert.Equal(1, Process.GetProcesses().Count(Function(q) susWatcher.MonoProcess.MonoExe(q) = "susSub1.exe"))
+            Assert.Equal(1, susWatcher.MonoProcess.GetProcessesByName("susSub1").Length)
 
             StopSub1()
             Assert.True(Eventually(Function() server.Records("1") = 1 AndAlso Sub1Running(), 60))

@@ -20,7 +20,7 @@ Module susClientInit
     Sub main()
         Dim mySettings As System.Configuration.AppSettingsReader
         mySettings = New System.Configuration.AppSettingsReader
-        If UBound(Diagnostics.Process.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName)) <> 0 Then
+        If UBound(MonoProcess.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName)) <> 0 Then
             End
         End If
 

@@ -4,7 +4,7 @@ Module susOldDataCleanUP
     Sub main()
         ' UBound is the process count minus one, so any nonzero value means another copy is
         ' running, and this one exits.
-        If UBound(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)) Then
+        If UBound(MonoProcess.GetProcessesByName(Process.GetCurrentProcess.ProcessName)) Then
             End
         End If
 

@@ -16,7 +16,7 @@ Public Class frmsusClientEndReq
     Private Sub frmsusClientEndReq_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' GetProcessesByName also returns this process, so a lone copy gives UBound 0. Any other
         ' running copy with the same name makes this one quit before it touches the registry.
-        If UBound(System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)) <> 0 Then
+        If UBound(MonoProcess.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)) <> 0 Then
             End
         End If
         ApPath = Application.StartupPath
@@ -67,7 +67,7 @@ Public Class frmsusClientEndReq
         For Each Proclist In Procs
             ' ProcessName has no extension, so the last four characters are cut off: a length of
             ' 14 for "susWatcher.exe" keeps "susWatcher". An ExeLength below 4 makes Mid throw.
-            If Proclist.ProcessName = Mid(myName, 1, ExeLength - 4) OrElse MonoExe(Proclist) = myName Then
+            If MonoProcess.ProcessName(Proclist) = Mid(myName, 1, ExeLength - 4) Then
                 ProcessID = Proclist.Id
                 ProcessAliveCheck = True
                 Exit For

@@ -15,7 +15,7 @@ Module susWatcher
     Public Sub main()
         Dim sr As New System.Configuration.AppSettingsReader()
         '起動チェック
-        If 0 <> UBound(System.Diagnostics.Process.GetProcessesByName _
+        If 0 <> UBound(MonoProcess.GetProcessesByName _
             (System.Diagnostics.Process.GetCurrentProcess.ProcessName)) Then
             End
         End If
@@ -680,7 +680,7 @@ Module susWatcher
         ps = Process.GetProcesses
         ProcessAliveCheck = False
         For Each p In ps
-            If p.ProcessName = Mid$(myName, 1, ExeLength - 4) OrElse MonoExe(p) = myName Then
+            If MonoProcess.ProcessName(p) = Mid$(myName, 1, ExeLength - 4) Then
                 ProcessID = p.Id
                 ProcessAliveCheck = True
                 Exit For
