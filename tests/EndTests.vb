@@ -7,10 +7,8 @@ Public Class EndTests
     ''' <summary>Starts susWatcher, with a cache file, against the stand-in; returns once susSub1 runs.</summary>
     Private Shared Function Agent() As Process
         FreshDatabase()
-        WriteSreg(Key, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port, "ReqIntvl=60")
-        IO.Directory.CreateDirectory(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client"))
-        IO.File.WriteAllText(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client/ListInfoFile_" & Environment.UserName), "")
-        StopSub1()
+        WatcherTests.Client()
+        IO.File.WriteAllText(WatcherTests.Cache, "")
         Dim p As Process = Start("susWatcher.exe")
         Assert.True(Eventually(Function() Sub1Running()))
         Return p

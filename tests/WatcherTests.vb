@@ -6,11 +6,11 @@ Public Class WatcherTests
     Const Key As String = "Software\SuspiciousUSBShutout\Client"
     Const Rows As String = "INSERT INTO USBList (SNo, Owner, Uname, Mname) VALUES ('AB12', 'o1', 'user1', NULL), ('Z9', NULL, NULL, 'pc2')"
     Shared ReadOnly Folder As String = IO.Path.Combine(Common, "SuspiciousUSBShutout/Client")
-    Shared ReadOnly Cache As String = IO.Path.Combine(Folder, "ListInfoFile_" & Environment.UserName)
+    Friend Shared ReadOnly Cache As String = IO.Path.Combine(Folder, "ListInfoFile_" & Environment.UserName)
     Shared ReadOnly Queue As String = IO.Path.Combine(Folder, "WorkFile_" & Environment.UserName)
 
     ''' <summary>Client settings that point at the stand-in on this machine; no cache, queue or susSub1.</summary>
-    Private Shared Sub Client(Optional ByVal reqIntvl As Integer = 60)
+    Friend Shared Sub Client(Optional ByVal reqIntvl As Integer = 60)
         WriteSreg(Key, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port, "ReqIntvl=" & reqIntvl)
         IO.Directory.CreateDirectory(Folder)
         IO.File.Delete(Cache)
