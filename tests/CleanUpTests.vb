@@ -28,8 +28,8 @@ Public Class CleanUpTests
 
     <Fact>
     Sub InAnotherHourOrOnAnotherDayNothingIsDeleted()
-        For Each schedule In {{"RegTimerTime=" & (Now.Hour + 1) Mod 24, "RegTimerDay=0"},
-                              {"RegTimerTime=" & Now.Hour, "RegTimerDay=" & ((Now.DayOfWeek + 1) Mod 7 + 1)}}
+        For Each schedule As String() In {New String() {"RegTimerTime=" & (Now.Hour + 1) Mod 24, "RegTimerDay=0"},
+                                          New String() {"RegTimerTime=" & Now.Hour, "RegTimerDay=" & ((Now.DayOfWeek + 1) Mod 7 + 1)}}
             LogRecords()
             WriteSreg(Key, schedule)
             Dim p As Process = Start("susOldDataCleanUp.exe")
