@@ -76,6 +76,7 @@ Public Class ClientInitTests
         Dim f As Client.frmInit = Opened()
         For Each bad In {({"", "50003", "Online"}, "IPアドレス又はホスト名の指定が正しくありません。"),
                          ({"srv03", "5x", "Online"}, "ポート番号の指定が正しくありません。"),
+                         ({"srv03", "1.5", "Online"}, "ポート番号の指定が正しくありません。"),
                          ({"srv03", "65536", "Online"}, "ポート番号の範囲が正しくありません。"),
                          ({"srv03", "0", "Online"}, "ポート番号の範囲が正しくありません。"),
                          ({"srv03", "50003", "Local"}, "モードの指定が正しくありません。")}

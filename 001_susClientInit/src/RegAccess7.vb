@@ -34,6 +34,7 @@ Module RegAccess7
         Rslt = True
         Try
             rtSize = WritePrivateProfileString(ApName, KeyName, Param, Filename)
+            If rtSize = 0 Then Rslt = False
         Catch e
             Rslt = False
         End Try
@@ -110,7 +111,7 @@ Module RegAccess7
             Security = FI.GetAccessControl()
 
             Dim Rule As System.Security.AccessControl.FileSystemAccessRule
-            Rule = New System.Security.AccessControl.FileSystemAccessRule("Everyone", System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.AccessControlType.Allow)
+            Rule = New System.Security.AccessControl.FileSystemAccessRule("Everyone", System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.AccessControlType.Allow)
 
             Security.AddAccessRule(Rule)
             FI.SetAccessControl(Security)

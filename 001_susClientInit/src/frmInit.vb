@@ -14,7 +14,7 @@ Public Class frmInit
         Else
             IP = txtIP.Text
         End If
-        If txtPort.Text = "" Or IsNumeric(txtPort.Text) = False Then
+        If txtPort.Text = "" Or IsNumeric(txtPort.Text) = False Or Integer.TryParse(txtPort.Text, wkval) = False Then
             MsgBox("ポート番号の指定が正しくありません。", , "susClientInit")
             Exit Sub
         Else

@@ -143,19 +143,19 @@ SKIPAREA2:
         If Not SetFlag Then
             Mode = "Online"
             Try
-                t = GetPrivateProfileString("NETSECTION", "susMode", "", sb, sb.Capacity, IniFileName)
+                t = GetPrivateProfileString("NETSECTION", "susMode", Mode, sb, sb.Capacity, IniFileName)
                 Mode = sb.ToString
             Catch e
             End Try
             IP = "127.0.0.1"
             Try
-                t = GetPrivateProfileString("NETSECTION", "susIPAddress", "", sb, sb.Capacity, IniFileName)
+                t = GetPrivateProfileString("NETSECTION", "susIPAddress", IP, sb, sb.Capacity, IniFileName)
                 IP = sb.ToString
             Catch e
             End Try
             Port = "49600"
             Try
-                t = GetPrivateProfileString("NETSECTION", "susPortNo", "", sb, sb.Capacity, IniFileName)
+                t = GetPrivateProfileString("NETSECTION", "susPortNo", Port, sb, sb.Capacity, IniFileName)
                 Port = sb.ToString
             Catch e
             End Try
