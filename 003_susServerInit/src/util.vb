@@ -66,7 +66,7 @@ Module RegAccess7
                        ByRef Rslt As Boolean)
         Rslt = True
         Try
-            WritePrivateProfileString(ApName, KeyName, Param, Filename)
+            If WritePrivateProfileString(ApName, KeyName, Param, Filename) = 0 Then Rslt = False
         Catch ex As Exception
             Rslt = False
         End Try
@@ -147,7 +147,7 @@ Module RegAccess7
             fsecurity = finfo.GetAccessControl()
             rule = New System.Security.AccessControl.FileSystemAccessRule( _
                 "Everyone", _
-                System.Security.AccessControl.FileSystemRights.FullControl, _
+                System.Security.AccessControl.FileSystemRights.Modify, _
                 System.Security.AccessControl.AccessControlType.Allow)
             fsecurity.AddAccessRule(rule)
             finfo.SetAccessControl(fsecurity)
