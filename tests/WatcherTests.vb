@@ -87,6 +87,19 @@ Public Class WatcherTests
         End Using
         Assert.False(IO.File.Exists(Queue))
         Assert.Equal("2|2026-01-02 03:04:05|a|pc;2|2026-01-02 03:04:05|b|pc", Query("SELECT * FROM AccessInfo ORDER BY rowid"))
+
+        ' A queued line whose date was written under other regional settings is left out; the lines after it are still sent.
+        Using server As New ServerStandIn
+            Dim c As String = "2|2026-01-02 03:04:05|c|pc"
+            For Each send In {(New Action(Sub() Watcher.susWatcher.SendServer(Record("d"))), c & ";2|2026-01-02 03:04:05|d|pc"),
+                              (New Action(AddressOf Watcher.susWatcher.SendServerY), c)}
+                Query("DELETE FROM AccessInfo")
+                IO.File.WriteAllText(Queue, "2" & vbTab & "16.12.2026 10:00:00" & vbTab & "x" & vbTab & "pc" & vbCrLf & queued & "c" & vbTab & "pc" & vbCrLf)
+                send.Item1()
+                Assert.False(IO.File.Exists(Queue))
+                Assert.Equal(send.Item2, Query("SELECT * FROM AccessInfo ORDER BY rowid"))
+            Next
+        End Using
     End Sub
 
     <Fact>

@@ -367,7 +367,7 @@ Public Class frmWatcher
     '   ドライブレターからドライブのシリアル番号を取得する
     Private Function VolumeSerialNumber(ByVal DrN As String) As String
         Dim SerializedNumber As String
-        Dim m As Management.ManagementObject
+        Dim m As Management.ManagementObject = Nothing
         Dim ct As String
         Dim qs As String
         Dim p As System.Management.PropertyData
@@ -397,6 +397,8 @@ Public Class frmWatcher
             Return Nothing
         Catch ex As Exception
             Return Nothing
+        Finally
+            If Not m Is Nothing Then m.Dispose()
         End Try
 
     End Function

@@ -80,7 +80,8 @@ Module susWatcher
         Port = "49600"
         PortNo = 49600
         Try
-            IP = GetReg("Software\SuspiciousUSBShutout\Client", "IPAddress")
+            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "IPAddress")
+            If RegWk <> "" Then IP = RegWk
             RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "PortNo")
             If RegWk <> "" Then
                 If IsNumeric(RegWk) = True Then
@@ -286,9 +287,10 @@ Module susWatcher
                     ' Short lines are widened to four slots so the reads of fields 0 to 3 below
                     ' stay in range.
                     If Listwk.Length < 4 Then
+                        Dim n As Integer = Listwk.Length
                         ReDim Preserve Listwk(3)
                         Dim i As Integer
-                        For i = Listwk.Length To 3
+                        For i = n To 3
                             Listwk(i) = ""
                         Next i
 
@@ -548,12 +550,13 @@ Module susWatcher
 
                             End Try
 
+                            ' A line whose date can't be read is left out, and the lines after it
+                            ' are still read and sent.
+                            If Date.TryParse(LogWk(2), Nothing) = False Then Continue Do
                             ilm = ilm + 1
                             ReDim Preserve LogFmtTbl(ilm)
                             With LogFmtTbl(ilm)
                                 .JobId = LogWk(1)
-                                ' An unparseable date throws out to the outer Catch. That ends the
-                                ' read, and only the records parsed before it are sent.
                                 .wDate = Date.Parse(LogWk(2))
                                 .UserName = LogWk(3)
                                 .MachineName = LogWk(4)
@@ -745,6 +748,7 @@ Module susWatcher
 
                             End Try
 
+                            If Date.TryParse(LogWk(2), Nothing) = False Then Continue Do
                             ilm = ilm + 1
                             ReDim Preserve LogFmtTbl(ilm)
                             With LogFmtTbl(ilm)
