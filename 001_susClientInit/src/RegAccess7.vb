@@ -41,8 +41,6 @@ Module RegAccess7
     End Sub
 
     Public Function GetReg(ByRef key As String, ByRef nm As String) As String
-        Dim inf As FileInfo
-        Dim fsx As FileStream
         Dim fn As String
 
         fn = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & key & ".sreg"
@@ -67,7 +65,6 @@ Module RegAccess7
 
     Public Function SetReg(ByRef key As String, ByRef nm As String, ByRef data As String) As Boolean
         Dim Rslt As Boolean
-        Dim ft As DateTime
         Dim pth As String
         Dim w As FileStream
 

@@ -18,8 +18,6 @@ Module susClientInit
     End Function
 
     Sub main()
-        Dim mySettings As System.Configuration.AppSettingsReader
-        mySettings = New System.Configuration.AppSettingsReader
         If UBound(MonoProcess.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName)) <> 0 Then
             End
         End If
@@ -29,7 +27,6 @@ Module susClientInit
         Dim i As Integer
         Dim sb As System.Text.StringBuilder
         Dim IniFileName As String
-        Dim Rtn As Integer
         Dim e As Exception
 
         ApPath = Application.StartupPath
