@@ -33,36 +33,36 @@ Module susClientInit
 
         SetFlag = True
 
-        RegWk = GetRegX("Software\SuspiciousUSBShutout\Client", "wkDir")
+        RegWk = GetRegX(RegKey, "wkDir")
 
         If Not RegWk = "" Then
             If System.IO.File.Exists(RegWk & "\" & "susClientInit.ini") Then
                 System.IO.File.Copy(RegWk & "\" & "susClientInit.ini", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\SuspiciousUSBShutout\Client\susClientInit.ini", True)
             End If
-            Call DeleteRegX("Software\SuspiciousUSBShutout\Client", "wkDir")
+            Call DeleteRegX(RegKey, "wkDir")
             SetFlag = False
         End If
 
-        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "Mode")
+        RegWk = GetReg(RegKey, RegMode)
         If RegWk = "" Then
             SetFlag = False
         Else
             Mode = RegWk
         End If
 
-        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "IPAddress")
+        RegWk = GetReg(RegKey, RegIP)
         If RegWk = "" Then
             SetFlag = False
         Else
             IP = RegWk
         End If
-        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "PortNo")
+        RegWk = GetReg(RegKey, RegPort)
         If RegWk = "" Then
             SetFlag = False
         Else
             Port = RegWk
         End If
-        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "ReqIntvl")
+        RegWk = GetReg(RegKey, RegReqIntvl)
         If RegWk = "" Then
             SetFlag = False
         Else
@@ -78,7 +78,7 @@ Module susClientInit
 
         AddCnt = 0
         Try
-            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "AddCnt")
+            RegWk = GetReg(RegKey, RegAddCnt)
             If Not RegWk = "" Then
                 If IsNumeric(RegWk) Then
                     AddCnt = Integer.Parse(RegWk)
@@ -86,7 +86,7 @@ Module susClientInit
                     ReDim AddLetter(AddCnt)
                     i2 = 0
                     For i = 1 To AddCnt
-                        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "AddLetter" & i.ToString)
+                        RegWk = GetReg(RegKey, RegAddLetter & i.ToString)
                         If Not RegWk = "" Then
                             i2 = i2 + 1
                             AddLetter(i2) = RegWk
@@ -108,7 +108,7 @@ SKIPAREA:
 
         DelCnt = 0
         Try
-            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "DelCnt")
+            RegWk = GetReg(RegKey, RegDelCnt)
             If Not RegWk = "" Then
                 If IsNumeric(RegWk) Then
                     DelCnt = Integer.Parse(RegWk)
@@ -116,7 +116,7 @@ SKIPAREA:
                     ReDim DelLetter(DelCnt)
                     i2 = 0
                     For i = 1 To DelCnt
-                        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "DelLetter" & i.ToString)
+                        RegWk = GetReg(RegKey, RegDelLetter & i.ToString)
                         If Not RegWk = "" Then
                             i2 = i2 + 1
                             DelLetter(i2) = RegWk

@@ -6,12 +6,12 @@ Public Class frmInit
     'Formロード時処理
     '---------------------------------------------------------------------------
     Private Sub frmInit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        RegWk = GetReg("Software\SuspiciousUSBShutout\Server", "PortNo")
+        RegWk = GetReg(RegKey, RegPort)
 
         If RegWk = "" Then             '初期設定が必要
             txtPort.Text = "49600"
             'レジストリに格納されたポート番号をセット
-            SetReg("Software\SuspiciousUSBShutout\Server", "PortNo", "49600")
+            SetReg(RegKey, RegPort, "49600")
             'DBファイルパス設定
             DBPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "\SuspiciousUSBShutout"
             AccessRightChange(DBPath)
@@ -24,7 +24,7 @@ Public Class frmInit
         End If
 
         '初期化サーバー用レジストリの削除
-        DeleteReg("Software\SuspiciousUSBShutout\Server", "EndRequest")
+        DeleteReg(RegKey, Endrequest)
 
     End Sub
 
@@ -44,7 +44,7 @@ Public Class frmInit
         If Not Int32.TryParse(Port, PortNum) Then PortNum = 0
         If PortNum >= 1 And PortNum <= 65535 Then
             'レジストリに格納されたポート番号をセット
-            SetReg("Software\SuspiciousUSBShutout\Server", "PortNo", Port)
+            SetReg(RegKey, RegPort, Port)
             End
         Else
             MsgBox("ポート番号の範囲が正しくありません。", vbOKOnly, "susServerInit")

@@ -80,12 +80,9 @@ Public Class frmWatcher
     End Sub
 
     Private Sub tmEndReq_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmEndReq.Tick
-        Dim subkey As String = "Software\SuspiciousUSBShutout\Client"
-        Dim name As String = "EndRequest"
-
         ' EndRequest = "1" in the registry asks this client to uninstall: send a JobId "3" log,
         ' set EndFlag, and let tmEnd exit.
-        If GetReg(subkey, name) = "1" Then
+        If GetReg(RegKey, EndRequest) = "1" Then
             tmEndReq.Enabled = False
             WkNow = Now
             LogDSFmt.JobId = "3"
@@ -99,10 +96,8 @@ Public Class frmWatcher
             ServerMtx.ReleaseMutex()
             UninstallFlag = False
             EndFlag = True      '  終了フラグセット
-            subkey = "Software\SuspiciousUSBShutout\Client"
-            name = "EndRequest"
             ' Reset to "0" so the request is not acted on again.
-            SetReg(subkey, name, "0")
+            SetReg(RegKey, EndRequest, "0")
             tmEnd.Enabled = True
         End If
     End Sub

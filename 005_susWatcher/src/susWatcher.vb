@@ -64,7 +64,7 @@ Module susWatcher
         End If
 
         ReqIntvl = 60
-        RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "ReqIntvl")
+        RegWk = GetReg(RegKey, RegReqIntvl)
         If RegWk <> "" Then
             Try
                 ReqIntvl = Integer.Parse(RegWk)
@@ -80,9 +80,9 @@ Module susWatcher
         Port = "49600"
         PortNo = 49600
         Try
-            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "IPAddress")
+            RegWk = GetReg(RegKey, RegIP)
             If RegWk <> "" Then IP = RegWk
-            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "PortNo")
+            RegWk = GetReg(RegKey, RegPort)
             If RegWk <> "" Then
                 If IsNumeric(RegWk) = True Then
                     PortNo = Integer.Parse(RegWk)
@@ -103,7 +103,7 @@ Module susWatcher
         AddCntwk = 0
         AddCnt = 0
         Try
-            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "AddCnt")
+            RegWk = GetReg(RegKey, RegAddCnt)
             If RegWk <> "" Then
                 If IsNumeric(RegWk) = True Then
 
@@ -119,7 +119,7 @@ Module susWatcher
 
                         For ii = 1 To AddCnt
 
-                            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "AddLetter" & ii.ToString())
+                            RegWk = GetReg(RegKey, RegAddLetter & ii.ToString())
 
                             If RegWk <> "" Then
                                 AddCntwk = AddCntwk + 1
@@ -141,7 +141,7 @@ Module susWatcher
         DelCntwk = 0
         DelCnt = 0
         Try
-            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "DelCnt")
+            RegWk = GetReg(RegKey, RegDelCnt)
             If RegWk <> "" Then
                 If IsNumeric(RegWk) = True Then
 
@@ -156,7 +156,7 @@ Module susWatcher
 
                         For ii = 1 To DelCnt
 
-                            RegWk = GetReg("Software\SuspiciousUSBShutout\Client", "DelLetter" & ii.ToString())
+                            RegWk = GetReg(RegKey, RegDelLetter & ii.ToString())
 
                             If RegWk <> "" Then
                                 DelCntwk = DelCntwk + 1
@@ -506,7 +506,7 @@ Module susWatcher
         If UninstallFlag = False Then
             If EndFlag = True Then
                 ProceedFlag = False
-            ElseIf GetReg("Software\SuspiciousUSBShutout\Client", "EndRequest") = "1" Then
+            ElseIf GetReg(RegKey, EndRequest) = "1" Then
                 ProceedFlag = False
             End If
 
@@ -642,7 +642,7 @@ Module susWatcher
         If UninstallFlag = False Then
             If EndFlag = True Then
                 ProceedFlag = False
-            ElseIf GetReg("Software\SuspiciousUSBShutout\Client", "EndRequest") = "1" Then
+            ElseIf GetReg(RegKey, EndRequest) = "1" Then
                 ProceedFlag = False
             End If
 
@@ -712,7 +712,7 @@ Module susWatcher
         If UninstallFlag = False Then
             If EndFlag = True Then
                 ProceedFlag = False
-            ElseIf GetReg("Software\SuspiciousUSBShutout\Client", "EndRequest") = "1" Then
+            ElseIf GetReg(RegKey, EndRequest) = "1" Then
                 ProceedFlag = False
             End If
 
