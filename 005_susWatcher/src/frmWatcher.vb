@@ -536,7 +536,7 @@ Public Class frmWatcher
             MsgMtx.WaitOne()
             ' MsgTbl is a 1-based FIFO: take slot 1 and shift the rest down.
             If MsgCnt > 0 Then
-                t = "ドライブ(" & MsgTbl(1) & ")のリムーバブル装置は使用を許可されていないので停止しました。"
+                t = MsgW2 & MsgTbl(1) & MsgW3
                 z = True
                 MsgCnt -= 1
                 If MsgCnt > 0 Then
