@@ -45,9 +45,9 @@ Module susWatcher
         KickLoop = 10
 
         Try
-            Configwk = sr.GetValue("EndIntvl", System.Type.GetType("System.String")).ToString()
+            Configwk = sr.GetValue("EndIntvl", GetType(String)).ToString()
             EndIntvl = Integer.Parse(Configwk)
-            Configwk = sr.GetValue("KickLoop", System.Type.GetType("System.String")).ToString()
+            Configwk = sr.GetValue("KickLoop", GetType(String)).ToString()
             KickLoop = Integer.Parse(Configwk)
 
         Catch ex As Exception
@@ -874,8 +874,7 @@ L0:
 
         Dim enc As System.Text.Encoding = _
                     System.Text.Encoding.GetEncoding("Shift-JIS")
-        Bytes = CType( _
-                  Array.CreateInstance(GetType(Byte), Length), Byte())
+        Bytes = New Byte(Length - 1) {}
         Array.Copy(enc.GetBytes(str), Start - 1, Bytes, 0, Length)
         SubStr = enc.GetString(Bytes)
         '---文字が途中で終わった場合、-1 する
