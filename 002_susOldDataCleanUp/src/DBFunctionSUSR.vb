@@ -31,7 +31,7 @@ Module DBFunctionSUSR
     Public Function RecordCountGet(ByRef cn As Object, ByRef cmd As Object, ByRef dr As Object, ByVal DBName As String, ByVal Table As String, ByVal StrWhere As String, ByRef Count As Integer, ByVal Sno As String) As Boolean
         Try
             dr = Execute(cn, cmd, "SELECT COUNT(*) FROM " & Table & Where(StrWhere))
-            Count = CInt(dr.Fields.Item(0).Value)
+            Count = dr.Fields.Item(0).Value
             dr.Close()
             Return True
         Catch ex As Exception

@@ -20,7 +20,7 @@ Public Class frmMain
             ListInfoCnt += 1
             ReDim Preserve ListInfoTbl(ListInfoCnt)
             With ListInfoTbl(ListInfoCnt)
-                .Tno = CInt(DBFunctionSUSR.dr1.Fields.Item(0).Value)
+                .Tno = DBFunctionSUSR.dr1.Fields.Item(0).Value
                 .Sno = DBFunctionSUSR.dr1.Fields.Item(1).Value.ToString()
                 .Owner = DBFunctionSUSR.dr1.Fields.Item(2).Value.ToString()
                 .Uname = DBFunctionSUSR.dr1.Fields.Item(3).Value.ToString()

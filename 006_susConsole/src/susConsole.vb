@@ -12,8 +12,8 @@ Module susConsole
         If Not DBFunctionSUSR.RecordSelect(DBFunctionSUSR.cn1, DBFunctionSUSR.cmd1, DBFunctionSUSR.dr1, DBName, _
                                            "Control", "FirstAccessDate, RegFlag, UName, PWD", "2") Then End
         If Not DBFunctionSUSR.dr1.EOF Then
-            ControlTbl.FirstAccessDate = CDate(DBFunctionSUSR.dr1.Fields.Item(0).Value)
-            ControlTbl.RegFlag = CBool(DBFunctionSUSR.dr1.Fields.Item(1).Value)
+            ControlTbl.FirstAccessDate = DBFunctionSUSR.dr1.Fields.Item(0).Value
+            ControlTbl.RegFlag = DBFunctionSUSR.dr1.Fields.Item(1).Value
             ControlTbl.UName = DBFunctionSUSR.dr1.Fields.Item(2).Value.ToString()
             ControlTbl.PWD = DBFunctionSUSR.dr1.Fields.Item(3).Value.ToString()
         End If
