@@ -3,8 +3,6 @@ Imports DB = susOldDataCleanUp.DBFunctionSUSR
 
 ''' <summary>susOldDataCleanUp's schedule, and the DBFunctionSUSR rules that it and susConsole use.</summary>
 Public Class CleanUpTests
-    Const Key As String = "Software\SuspiciousUSBShutout\Server"
-
     ''' <summary>300 padded rows 13 months old, and one each 11 months old and new.</summary>
     Private Shared Sub LogRecords()
         Dim old As String = Now.AddMonths(-13).ToString("yyyy-MM-dd HH:mm:ss")
@@ -17,9 +15,9 @@ Public Class CleanUpTests
     <Fact>
     Sub InItsHourItDeletesRecordsOlderThanTwelveMonthsAndCompacts()
         LogRecords()
-        WriteSreg(Key, "RegTimerTime=" & Now.Hour, "RegTimerDay=" & (Now.DayOfWeek + 1))
+        WriteSreg(ServerKey, "RegTimerTime=" & Now.Hour, "RegTimerDay=" & (Now.DayOfWeek + 1))
         Dim p As Process = Start("susOldDataCleanUp.exe")
-        Assert.True(Eventually(Function() ReadSreg(Key).Contains("CleanUpworking=0")))
+        Assert.True(Eventually(Function() ReadSreg(ServerKey).Contains("CleanUpworking=0")))
         p.Kill()
         Assert.Equal("kept;new", Query("SELECT UserName FROM AccessInfo ORDER BY dbDateTime"))
         Assert.Equal("0", Query("PRAGMA freelist_count"))
@@ -31,20 +29,20 @@ Public Class CleanUpTests
         For Each schedule As String() In {New String() {"RegTimerTime=" & (Now.Hour + 1) Mod 24, "RegTimerDay=0"},
                                           New String() {"RegTimerTime=" & Now.Hour, "RegTimerDay=" & ((Now.DayOfWeek + 1) Mod 7 + 1)}}
             LogRecords()
-            WriteSreg(Key, schedule)
+            WriteSreg(ServerKey, schedule)
             Dim p As Process = Start("susOldDataCleanUp.exe")
             Threading.Thread.Sleep(4000)
             p.Kill()
             Assert.Equal("302", Query("SELECT COUNT(*) FROM AccessInfo"))
-            Assert.DoesNotContain("CleanUpworking", ReadSreg(Key))
+            Assert.DoesNotContain("CleanUpworking", ReadSreg(ServerKey))
         Next
     End Sub
 
     <Fact>
     Sub AnEndRequestIsClearedAndEndsIt()
-        WriteSreg(Key, "CleanUpEndRequerst=1")
+        WriteSreg(ServerKey, "CleanUpEndRequerst=1")
         Assert.True(Start("susOldDataCleanUp.exe").WaitForExit(30000))
-        Assert.Contains("CleanUpEndRequerst=0", ReadSreg(Key))
+        Assert.Contains("CleanUpEndRequerst=0", ReadSreg(ServerKey))
     End Sub
 
     Private Shared Function Open() As Boolean

@@ -3,29 +3,27 @@ Imports Client = susClientInit
 
 ''' <summary>susClientInit: its start loads the client settings; 設定 saves them; closing resets.</summary>
 Public Class ClientInitTests
-    Const Key As String = "Software\SuspiciousUSBShutout\Client"
-
     Private Shared Function Stored(ByVal name As String) As String
-        Return Client.RegAccess7.GetReg(Key, name)
+        Return Client.RegAccess7.GetReg(ClientKey, name)
     End Function
 
     <Fact>
     Sub StartShowsStoredSettingsElseTheIniCopiedFromWkDir()
-        WriteSreg(Key, "Mode=Offline", "IPAddress=srv01", "PortNo=50001", "ReqIntvl=5", "AddCnt=0", "DelCnt=0")
+        WriteSreg(ClientKey, "Mode=Offline", "IPAddress=srv01", "PortNo=50001", "ReqIntvl=5", "AddCnt=0", "DelCnt=0")
         Assert.Equal("cmbMode=Offline" & vbLf & "txtIP=srv01" & vbLf & "txtPort=50001",
                      Drive("susClientInit.exe", "form:frmInit", "show:cmbMode", "show:txtIP", "show:txtPort", "exit"))
 
         ' PortNo missing: the ini is read, after it is copied from the wkDir folder.
-        WriteSreg(Key, "Mode=Offline", "IPAddress=srv01", "ReqIntvl=5", "AddCnt=0", "DelCnt=0")
+        WriteSreg(ClientKey, "Mode=Offline", "IPAddress=srv01", "ReqIntvl=5", "AddCnt=0", "DelCnt=0")
         Dim wk As String = IO.Path.Combine(IO.Path.GetTempPath(), "wkDir")
         IO.Directory.CreateDirectory(wk)
         IO.Directory.CreateDirectory(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client"))
         IO.File.WriteAllText(IO.Path.Combine(wk, "susClientInit.ini"),
             "[NETSECTION]" & vbCrLf & "susMode=Online" & vbCrLf & "susIPAddress=srv02" & vbCrLf & "susPortNo=50002" & vbCrLf)
-        Client.RegAccess7.SetRegX(Key, "wkDir", wk)
+        Client.RegAccess7.SetRegX(ClientKey, "wkDir", wk)
         Assert.Equal("cmbMode=Online" & vbLf & "txtIP=srv02" & vbLf & "txtPort=50002",
                      Drive("susClientInit.exe", "form:frmInit", "show:cmbMode", "show:txtIP", "show:txtPort", "exit"))
-        Assert.Equal("", Client.RegAccess7.GetRegX(Key, "wkDir"))
+        Assert.Equal("", Client.RegAccess7.GetRegX(ClientKey, "wkDir"))
         Assert.True(IO.File.Exists(IO.Path.Combine(Common, "SuspiciousUSBShutout/Client/susClientInit.ini")))
     End Sub
 
@@ -59,7 +57,7 @@ Public Class ClientInitTests
 
     <Fact>
     Sub SaveWritesEverySettingAndCloses()
-        WriteSreg(Key)
+        WriteSreg(ClientKey)
         Dim f As Client.frmInit = Opened()
         f.txtIP.Text = "srv03"
         f.txtPort.Text = "50003"
@@ -72,7 +70,7 @@ Public Class ClientInitTests
 
     <Fact>
     Sub SaveRefusesEachBadEntryAndWritesNothing()
-        WriteSreg(Key, "Mode=Online")
+        WriteSreg(ClientKey, "Mode=Online")
         Dim f As Client.frmInit = Opened()
         For Each bad In {({"", "50003", "Online"}, "IPアドレス又はホスト名の指定が正しくありません。"),
                          ({"srv03", "5x", "Online"}, "ポート番号の指定が正しくありません。"),
@@ -85,14 +83,14 @@ Public Class ClientInitTests
             f.cmbMode.Text = bad.Item1(2)
             Assert.Equal({bad.Item2}, Messages(Sub() f.Button2.PerformClick()))
             Assert.False(f.IsDisposed)
-            Assert.Equal("[REG]" & vbCrLf & "Mode=Online" & vbCrLf, ReadSreg(Key))
+            Assert.Equal("[REG]" & vbCrLf & "Mode=Online" & vbCrLf, ReadSreg(ClientKey))
         Next
         f.Dispose()
     End Sub
 
     <Fact>
     Sub ClosingUnsavedWritesTheDefaultsAndKeepsTheLetters()
-        WriteSreg(Key, "Mode=Offline", "IPAddress=srv01", "PortNo=50001", "AddCnt=1", "AddLetter1=E:\")
+        WriteSreg(ClientKey, "Mode=Offline", "IPAddress=srv01", "PortNo=50001", "AddCnt=1", "AddLetter1=E:\")
         Dim f As Client.frmInit = Opened()
         f.Close()
         Assert.Equal({"Online", "127.0.0.1", "49600", "15", "1", "E:\"},

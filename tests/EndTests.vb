@@ -2,8 +2,6 @@ Imports Xunit
 
 ''' <summary>susWatcher's watch over susSub1, and susClientEndRequest ending both.</summary>
 Public Class EndTests
-    Const Key As String = "Software\SuspiciousUSBShutout\Client"
-
     ''' <summary>Starts susWatcher, with a cache file, against the stand-in; returns once susSub1 runs.</summary>
     Private Shared Function Agent() As Process
         FreshDatabase()
@@ -40,11 +38,11 @@ Public Class EndTests
             Assert.Equal(1, server.Records("3"))
         End Using
         Assert.Equal("[REG]" & vbCrLf & "Mode=" & vbCrLf & "IPAddress=" & vbCrLf & "PortNo=" & vbCrLf & "ReqIntvl=60" & vbCrLf &
-                     "EndRequest=" & vbCrLf & "EndRequestSub1=" & vbCrLf, ReadSreg(Key))
+                     "EndRequest=" & vbCrLf & "EndRequestSub1=" & vbCrLf, ReadSreg(ClientKey))
 
         ' With neither program running, nothing is asked.
-        WriteSreg(Key, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port)
+        WriteSreg(ClientKey, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port)
         Assert.True(Start("susClientEndRequest.exe").WaitForExit(60000))
-        Assert.Equal("[REG]" & vbCrLf & "Mode=" & vbCrLf & "IPAddress=" & vbCrLf & "PortNo=" & vbCrLf, ReadSreg(Key))
+        Assert.Equal("[REG]" & vbCrLf & "Mode=" & vbCrLf & "IPAddress=" & vbCrLf & "PortNo=" & vbCrLf, ReadSreg(ClientKey))
     End Sub
 End Class

@@ -7,6 +7,9 @@ Module Helpers
     ''' <summary>Where the programs keep their .sreg files and database on this host.</summary>
     Public ReadOnly Common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
     Public ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    ''' <summary>The client's and the server's settings keys (the .sreg files under Common).</summary>
+    Public Const ClientKey As String = "Software\SuspiciousUSBShutout\Client"
+    Public Const ServerKey As String = "Software\SuspiciousUSBShutout\Server"
 
     ''' <summary>Runs action on this thread while another answers each message box that opens.</summary>
     Function Messages(ByVal action As Action) As List(Of String)
@@ -140,7 +143,7 @@ Class ServerStandIn
     Private ReadOnly Server As Process
 
     Sub New()
-        WriteSreg("Software\SuspiciousUSBShutout\Server", "PortNo=" & Port)
+        WriteSreg(ServerKey, "PortNo=" & Port)
         Server = Start("susServer.exe")
         AddHandler Server.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then SyncLock Lines : Lines.Add(e.Data) : End SyncLock
         Server.BeginOutputReadLine()

@@ -3,7 +3,6 @@ Imports Watcher = susWatcher
 
 ''' <summary>susWatcher with the server stand-in: the USB list, its menu, the trial's end, and the log queue.</summary>
 Public Class WatcherTests
-    Const Key As String = "Software\SuspiciousUSBShutout\Client"
     Const Rows As String = "INSERT INTO USBList (SNo, Owner, Uname, Mname) VALUES ('AB12', 'o1', 'user1', NULL), ('Z9', NULL, NULL, 'pc2')"
     Shared ReadOnly Folder As String = IO.Path.Combine(Common, "SuspiciousUSBShutout/Client")
     Friend Shared ReadOnly Cache As String = IO.Path.Combine(Folder, "ListInfoFile_" & Environment.UserName)
@@ -11,7 +10,7 @@ Public Class WatcherTests
 
     ''' <summary>Client settings that point at the stand-in on this machine; no cache, queue or susSub1.</summary>
     Friend Shared Sub Client(Optional ByVal reqIntvl As Integer = 60)
-        WriteSreg(Key, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port, "ReqIntvl=" & reqIntvl)
+        WriteSreg(ClientKey, "Mode=Online", "IPAddress=127.0.0.1", "PortNo=" & ServerStandIn.Port, "ReqIntvl=" & reqIntvl)
         IO.Directory.CreateDirectory(Folder)
         IO.File.Delete(Cache)
         IO.File.Delete(Queue)
