@@ -58,6 +58,10 @@ Public Class frmWatcher
         TaskIcon.Icon = Icon    '   プロパティIconに格納してあるアイコンを使う
         TaskIcon.ContextMenuStrip = CMS '  コンテキストメニューを使用
         TaskIcon.Visible = True '   タスクトレイに表示
+        ' Under Mono the icon's finalizer, run at End, waits for an X event that no message loop
+        ' delivers any more, or fails on the closed X connection: the process hangs or crashes.
+        ' The icon goes with the process.
+        GC.SuppressFinalize(TaskIcon)
 
         ' EndIntvl is in seconds, e.g. 3 gives 3000 ms, replacing the designer intervals.
         tmAlive.Interval = EndIntvl * 1000  '   susSub1.exe監視処理 
